@@ -89,7 +89,7 @@ namespace GameServerInfo
             }
             catch (SocketException)
             {
-                Players.Clear();
+                // Nothing answered: IsOnline stays false.
             }
         }
 
