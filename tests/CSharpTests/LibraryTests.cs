@@ -8,7 +8,7 @@ namespace CSharpTests
         readonly Library library = new Library();
 
         [Fact]
-        public void ArgumentsCountQuotedTextAsOneAndAreEmptyPastTheLast()
+        public void ArgumentsAndTheTextLeftAndRightOfADelimiter()
         {
             string text = "!say  \"two  words\" next";
             Assert.Equal("!say", library.ExtractArgument(text, 1));
@@ -17,12 +17,8 @@ namespace CSharpTests
             Assert.Equal("", library.ExtractArgument(text, 4));
             Assert.Equal("b", library.ExtractArgument("a    b", 2));
             Assert.Equal("", library.ExtractArgument("!say \"open", 2));
-        }
 
-        [Fact]
-        public void LeftAndRightOfTakeTheFirstOrLastDelimiterAndKeepTextWithoutIt()
-        {
-            string text = "!query host:27015 Quake3";
+            text = "!query host:27015 Quake3";
             Assert.Equal("host:27015 Quake3", library.RightOf(text, " ", false, false));
             Assert.Equal("Quake3", library.RightOf(text, " ", false, true));
             Assert.Equal("!query", library.LeftOf(text, " ", false, false));
