@@ -33,7 +33,7 @@ namespace Pmcc
                 result = ExtractArg(ref text);
                 text = text.Trim();
             }
-            return result ?? "";
+            return result;
         }
 
         /// <summary>

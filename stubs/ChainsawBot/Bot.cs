@@ -5,7 +5,6 @@
 // "nick text" for a private message. At the end of input it disposes of the plugins and stops.
 using System;
 using System.Collections.Generic;
-using System.Linq;
 using System.Reflection;
 using System.Runtime.Remoting;
 using System.Runtime.Remoting.Channels;
@@ -40,9 +39,10 @@ namespace ChainsawBot
                 }
             }
             foreach (object plugin in plugins)
+            {
                 (plugin as IChainsaw)?.Load();
-            foreach (object plugin in plugins)
                 (plugin as IPlugin)?.Load();
+            }
             Console.WriteLine("Chainsaw stand-in: " + plugins.Count + " plugins loaded, remote layer at tcp://localhost:8088/Chainsaw.");
 
             for (string line = Console.ReadLine(); line != null; line = Console.ReadLine())
