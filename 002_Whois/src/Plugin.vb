@@ -156,10 +156,11 @@ Public Class Plugin
                     strprogress = myService.GetWhoIS(ExtractArgument(text, 2))
                     ' Everything from NOTICE: onward is dropped, case-insensitively.
                     strprogress = Plugin.LeftOf(strprogress, "NOTICE:")
-                    ' Tabs, line feeds and runs of spaces are flattened so the record is sent as
-                    ' one chat line.
+                    ' Tabs, carriage returns, line feeds and runs of spaces are flattened so the record is
+                    ' sent as one chat line.
                     strprogress = Replace(strprogress, vbTab, " ")
                     strprogress = Replace(strprogress, vbLf, " ")
+                    strprogress = Replace(strprogress, vbCr, " ")
                     Do While InStr(strprogress, "  ") > 0
                         strprogress = Replace(strprogress, "  ", " ")
                     Loop
