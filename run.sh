@@ -28,7 +28,7 @@ stop_host() {
 }
 stop_host
 mkdir -p "$run/tmp"
-fastcgi-mono-server4 /applications=/chainsaw:"$root/004_Chainsaw/src",/stubs:"$root/stubs/services" \
+fastcgi-mono-server4 /applications=/chainsaw:"$root/src/Chainsaw",/stubs:"$root/stubs/services" \
     /socket=tcp:127.0.0.1:9087 >"$run/fastcgi.log" 2>&1 &
 echo $! >"$run/fastcgi.pid"
 trap stop_host EXIT
@@ -43,8 +43,8 @@ case "${1:-}" in
         dotnet test Chainsaw.slnx --no-build
         ;;
     start)
-        mono stubs/ChainsawBot/bin/Debug/net48/ChainsawBot.exe 002_Whois/src/bin/Debug/net48/Whois.dll \
-            005_Horoscope/src/bin/Debug/net48/Horoscope.dll 006_QueryGameServer/src/bin/Debug/net48/QueryGameServer.dll
+        mono stubs/ChainsawBot/bin/Debug/net48/ChainsawBot.exe src/Whois/bin/Debug/net48/Whois.dll \
+            src/Horoscope/bin/Debug/net48/Horoscope.dll src/QueryGameServer/bin/Debug/net48/QueryGameServer.dll
         ;;
     *)
         echo "usage: bash run.sh test|start" >&2
