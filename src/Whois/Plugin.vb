@@ -55,10 +55,10 @@ Public Class Plugin
         Dim result As String = String.Empty
         ' Collapsing is skipped when quotes are present, so spacing inside a quoted argument is
         ' kept.
-        If Text.IndexOf("""") = -1 Then
+        If text.IndexOf("""") = -1 Then
             ' Remove double spaces if there are no quotes
-            Do While Text.IndexOf("  ") <> -1
-                Text = Replace(Text, "  ", " ")
+            Do While text.IndexOf("  ") <> -1
+                text = Replace(text, "  ", " ")
             Loop
         End If
         ' Each pass strips one argument off text, so after the loop result holds the requested
@@ -128,9 +128,8 @@ Public Class Plugin
             Return String.Empty
         End If
 
-        Dim final As String = result
         Text = Text.Trim()
-        Return final
+        Return result
     End Function
 
     Public Sub OnPrivateMessage(ByVal nick As String, ByVal text As String, ByVal channel As String, ByVal userLevel As Integer, ByVal server As String) Implements Chainsaw.Interfaces.IPlugin.OnPrivateMessage
@@ -145,35 +144,35 @@ Public Class Plugin
             'Check if its just a query
             If String.IsNullOrEmpty(ExtractArgument(text, 2)) Then
                 ' send help
-                _eventArgs.Command = "bot_say " & Convert.ToString(IIf(channel = "", nick, channel)) & " The syntax of the command is incorrect."
+                _eventArgs.Command = "bot_say " & IIf(channel = "", nick, channel) & " The syntax of the command is incorrect."
                 RaiseEvent ExecuteCommand(Me, _eventArgs)
             Else
                 ' A new client is made per request, and the call blocks this handler until the
                 ' service replies or times out.
                 Dim myService As New net.webservicex.www.whois
-                Dim strprogress As String
+                Dim strReply As String
                 Try
-                    strprogress = myService.GetWhoIS(ExtractArgument(text, 2))
+                    strReply = myService.GetWhoIS(ExtractArgument(text, 2))
                     ' Everything from NOTICE: onward is dropped, case-insensitively.
-                    strprogress = Plugin.LeftOf(strprogress, "NOTICE:")
+                    strReply = Plugin.LeftOf(strReply, "NOTICE:")
                     ' Tabs, carriage returns, line feeds and runs of spaces are flattened so the record is
                     ' sent as one chat line.
-                    strprogress = Replace(strprogress, vbTab, " ")
-                    strprogress = Replace(strprogress, vbLf, " ")
-                    strprogress = Replace(strprogress, vbCr, " ")
-                    Do While InStr(strprogress, "  ") > 0
-                        strprogress = Replace(strprogress, "  ", " ")
+                    strReply = Replace(strReply, vbTab, " ")
+                    strReply = Replace(strReply, vbLf, " ")
+                    strReply = Replace(strReply, vbCr, " ")
+                    Do While InStr(strReply, "  ") > 0
+                        strReply = Replace(strReply, "  ", " ")
                     Loop
-                    strprogress = Plugin.LeftOf(strprogress, " >>> ") '  Last update of whois database: Sat, 14 Oct 2006 01:10:15 UTC  <<< 
+                    strReply = Plugin.LeftOf(strReply, " >>> ") '  Last update of whois database: Sat, 14 Oct 2006 01:10:15 UTC  <<< 
                 Catch ex As Exception
                     ' Any failure is posted to the channel as its message instead of a record.
-                    strprogress = ex.Message
+                    strReply = ex.Message
                 End Try
                 ' This sits outside the Try, so the client is disposed whether the lookup worked
                 ' or failed.
                 myService.Dispose()
                 ' With an empty channel the reply goes to the nick as a private message.
-                _eventArgs.Command = "bot_say " & Convert.ToString(IIf(channel = "", nick, channel)) & " " & strprogress
+                _eventArgs.Command = "bot_say " & IIf(channel = "", nick, channel) & " " & strReply
                 RaiseEvent ExecuteCommand(Me, _eventArgs)
             End If
 
