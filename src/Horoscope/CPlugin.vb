@@ -34,7 +34,7 @@ Public Class CPlugin
                             ' Sign names are compared case-insensitively.
                             If colSigns(i).ZodiacSign.ToLower = _Library.ExtractArgument(text, 2).ToLower Then
                                 strTemp = Chr(2) & colSigns(i).ZodiacSign & Chr(2) & ": " & _Library.RightOf(colSigns(i).DailyForecast, "Yahoo!", True, False)
-                                strTemp = Replace(strTemp, Chr(9), "")
+                                strTemp = Replace(strTemp, vbTab, "")
                                 strTemp = Replace(strTemp, vbLf, "")
                                 strTemp = Replace(strTemp, vbCr, "")
                                 ' One Replace pass only halves a run of spaces (four become two),

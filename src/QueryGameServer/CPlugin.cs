@@ -60,8 +60,7 @@ namespace QueryGameServer
                         " Name: " + GameServer.CleanName(p.Name) +
                         ", Score: " + p.Score +
                         ", Ping: " + p.Ping +
-                        ", Time: " + p.Time +
-                        "");
+                        ", Time: " + p.Time);
                     // Waits two seconds between player lines, so a server with 10 players takes
                     // about 20 seconds to finish replying while this call blocks.
                     Thread.Sleep(2000);
